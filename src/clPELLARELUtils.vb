@@ -153,7 +153,7 @@ Public Class clPELLARELUtils
         subkeys = rootkey.GetSubKeyNames()
 
         For i = LBound(subkeys) To UBound(subkeys)
-            If subkeys(i) = subtree Then
+            If String.Equals(subkeys(i), subtree, StringComparison.OrdinalIgnoreCase) Then
                 rootkey.DeleteSubKeyTree(subtree)
             End If
         Next
