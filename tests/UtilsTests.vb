@@ -30,22 +30,16 @@ Public Class UtilsTests
     End Sub
 
     <Fact>
-    Public Sub Delregkey_DeletesNamedSubtreeWhateverItsCase()
+    Public Sub Delregkey_DeletesNamedSubtreeWhateverItsCaseAndNothingElse()
         clPELLARELUtils.SaveReg(True, "Tests\Child1\Deep", "x", "1")
         clPELLARELUtils.SaveReg(True, "Tests\Child2", "x", "2")
 
-        clPELLARELUtils.delregkey(True, "Tests", "Child1")
-
-        Assert.Equal("gone", clPELLARELUtils.ReadReg(True, "Tests\Child1\Deep", "x", "gone"))
-        Assert.Equal("2", clPELLARELUtils.ReadReg(True, "Tests\Child2", "x", "gone"))
-    End Sub
-
-    <Fact>
-    Public Sub Delregkey_AbsentSubtreeDeletesNothing()
-        clPELLARELUtils.SaveReg(True, "Tests\Child2", "x", "2")
-
+        ' An absent subtree deletes nothing.
         clPELLARELUtils.delregkey(True, "Tests", "Child")
+        Assert.Equal("1", clPELLARELUtils.ReadReg(True, "Tests\Child1\Deep", "x", "gone"))
 
+        clPELLARELUtils.delregkey(True, "Tests", "Child1")
+        Assert.Equal("gone", clPELLARELUtils.ReadReg(True, "Tests\Child1\Deep", "x", "gone"))
         Assert.Equal("2", clPELLARELUtils.ReadReg(True, "Tests\Child2", "x", "gone"))
     End Sub
 
