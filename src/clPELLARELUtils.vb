@@ -51,14 +51,13 @@ Public Class clPELLARELUtils
         Dim principal As System.Security.Principal.WindowsPrincipal
 
         If HKCU Then
-            If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True) Is Nothing Then
+            retKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True)
+            If retKey Is Nothing Then
                 rootKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
                 ' CreateSubKey also creates any missing intermediate keys. Only the parent handle
                 ' is closed here; retKey stays open until the value is written.
                 retKey = rootKey.CreateSubKey(regpath & "\" & subpath)
                 rootKey.Close()
-            Else
-                retKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True)
             End If
         Else
             ' Machine-wide writes need administrator rights. Without them the value goes under the
@@ -66,20 +65,18 @@ Public Class clPELLARELUtils
             ' case.
             principal = New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())
             If Not principal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator) Then
-                If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Classes\VirtualStore\MACHINE\SOFTWARE\" & regpath & "\" & subpath, True) Is Nothing Then
+                retKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Classes\VirtualStore\MACHINE\SOFTWARE\" & regpath & "\" & subpath, True)
+                If retKey Is Nothing Then
                     rootKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Classes", True)
                     retKey = rootKey.CreateSubKey("VirtualStore\MACHINE\SOFTWARE\" & regpath & "\" & subpath)
                     rootKey.Close()
-                Else
-                    retKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Classes\VirtualStore\MACHINE\SOFTWARE\" & regpath & "\" & subpath, True)
                 End If
             Else
-                If Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True) Is Nothing Then
+                retKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True)
+                If retKey Is Nothing Then
                     rootKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE", True)
                     retKey = rootKey.CreateSubKey(regpath & "\" & subpath)
                     rootKey.Close()
-                Else
-                    retKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True)
                 End If
             End If
         End If
@@ -148,8 +145,12 @@ Public Class clPELLARELUtils
             rootkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & regpath & "\" & subpath, True)
         End If
 
-        ' DeleteSubKeyTree runs only when subtree is a direct child of the opened key. When it is
-        ' absent nothing is deleted.
+        ' DeleteSubKeyTree runs only when subtree is a direct child of the opened key. When the key
+        ' or the subtree is absent nothing is deleted.
+        If rootkey Is Nothing Then
+            Return
+        End If
+
         subkeys = rootkey.GetSubKeyNames()
 
         For i = LBound(subkeys) To UBound(subkeys)
@@ -157,6 +158,7 @@ Public Class clPELLARELUtils
                 rootkey.DeleteSubKeyTree(subtree)
             End If
         Next
+        rootkey.Close()
 
     End Sub
     Public Shared Sub AutoComplete(ByRef cb As System.Windows.Forms.ComboBox, ByVal e As System.Windows.Forms.KeyPressEventArgs, Optional ByVal blnLimitToList As Boolean = False)

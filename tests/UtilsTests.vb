@@ -34,8 +34,9 @@ Public Class UtilsTests
         clPELLARELUtils.SaveReg(True, "Tests\Child1\Deep", "x", "1")
         clPELLARELUtils.SaveReg(True, "Tests\Child2", "x", "2")
 
-        ' An absent subtree deletes nothing.
+        ' An absent subtree, or a settings key never created, deletes nothing.
         clPELLARELUtils.delregkey(True, "Tests", "Child")
+        clPELLARELUtils.delregkey(True, "Tests\Never", "Child1")
         Assert.Equal("1", clPELLARELUtils.ReadReg(True, "Tests\Child1\Deep", "x", "gone"))
 
         clPELLARELUtils.delregkey(True, "Tests", "Child1")
