@@ -24,7 +24,7 @@ Partial Class Form1
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
         Me.butResetReg = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.butClose = New System.Windows.Forms.Button()
         Me.butResetSQL = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
@@ -37,14 +37,14 @@ Partial Class Form1
         Me.butResetReg.Text = "Reset PELLAREL SPM RegKeys"
         Me.butResetReg.UseVisualStyleBackColor = True
         '
-        'Button2
+        'butClose
         '
-        Me.Button2.Location = New System.Drawing.Point(396, 85)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
-        Me.Button2.TabIndex = 1
-        Me.Button2.Text = "Close"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.butClose.Location = New System.Drawing.Point(396, 85)
+        Me.butClose.Name = "butClose"
+        Me.butClose.Size = New System.Drawing.Size(75, 23)
+        Me.butClose.TabIndex = 1
+        Me.butClose.Text = "Close"
+        Me.butClose.UseVisualStyleBackColor = True
         '
         'butResetSQL
         '
@@ -60,7 +60,7 @@ Partial Class Form1
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(491, 122)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.butClose)
         Me.Controls.Add(Me.butResetSQL)
         Me.Controls.Add(Me.butResetReg)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -72,7 +72,7 @@ Partial Class Form1
 
     End Sub
     Friend WithEvents butResetReg As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents butClose As System.Windows.Forms.Button
     Friend WithEvents butResetSQL As System.Windows.Forms.Button
 
 End Class

@@ -1,6 +1,6 @@
 Public Class Form1
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub butClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butClose.Click
         ' OK is reported to a caller that shows this form as a dialog.
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()

@@ -76,7 +76,7 @@ Public Class FormTests
     Public Sub CloseButton_ClosesWithOK()
         Dim closed As New List(Of String)
 
-        Assert.Equal(DialogResult.OK, Press(New Form1(), "Button2", closed))
+        Assert.Equal(DialogResult.OK, Press(New Form1(), "butClose", closed))
         Assert.Empty(closed)
     End Sub
 
