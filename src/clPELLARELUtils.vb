@@ -90,8 +90,6 @@ Public Class clPELLARELUtils
         Dim retKey As Microsoft.Win32.RegistryKey
         Dim strval As Object
 
-        Dim retval As String
-
         Dim principal As System.Security.Principal.WindowsPrincipal
 
 
@@ -128,8 +126,7 @@ Public Class clPELLARELUtils
         retKey.Close()
 
         ' The stored object is converted to String, so a numeric value comes back as its text.
-        retval = strval
-        Return retval
+        Return strval
 
     End Function
 
