@@ -333,16 +333,14 @@ Public Class clPELLARELUtils
     End Function
 
     Public Shared Sub RestoreColumnWidths(dgv As DataGridView, dgvid As String)
-        ' This local regpath is only the subpath. ReadReg still builds the full key from the
-        ' shared regpath.
-        Dim regpath As String = "\Columns" & dgvid & "\"
+        Dim subpath As String = "\Columns" & dgvid & "\"
 
         For colidx = 0 To dgv.Columns.Count - 1
 
             ' The default of 0 leaves a column at its current width when no width was saved.
-            If CInt(ReadReg(True, regpath, "Column" & colidx & "Width", 0)) > 0 Then
+            If CInt(ReadReg(True, subpath, "Column" & colidx & "Width", 0)) > 0 Then
 
-                dgv.Columns(colidx).Width = CInt(ReadReg(True, regpath, "Column" & colidx & "Width", 0))
+                dgv.Columns(colidx).Width = CInt(ReadReg(True, subpath, "Column" & colidx & "Width", 0))
 
             End If
 
