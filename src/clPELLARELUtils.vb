@@ -166,7 +166,7 @@ Public Class clPELLARELUtils
 
         Dim strFindStr As String
 
-        If e.KeyChar = Chr(8) Then
+        If e.KeyChar = ControlChars.Back Then
             ' The user pressed backspace. This is trickier than you might expect.
             If cb.SelectionStart <= 1 Then
                 ' Everything is selected, so the user is really trying to delete the
